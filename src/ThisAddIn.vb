@@ -158,9 +158,9 @@ Public NotInheritable Class ThisAddIn
                 If proc.MainWindowTitle.Length > 0 Then
                     If proc.ProcessName = "POWERPNT" Or proc.ProcessName = "POWERPNT.EXE" Or proc.ProcessName = "PPTVIEW" Or proc.ProcessName = "PPTVIEW.EXE" Then
                         Dim nameWithoutExtension As String = name
-                        ' ".pptx" is stripped before ".ppt", so "deck.pptx" becomes "deck" rather
-                        ' than "deckx".
-                        nameWithoutExtension = nameWithoutExtension.Replace(".pptx", "").Replace(".ppsx", "").Replace(".ppt", "").Replace(".pps", "").Replace(".pptm", "").Replace(".ppsm", "")
+                        ' The four-letter extensions are stripped before ".ppt" and ".pps", so
+                        ' "deck.pptm" becomes "deck" rather than "deckm".
+                        nameWithoutExtension = nameWithoutExtension.Replace(".pptx", "").Replace(".ppsx", "").Replace(".pptm", "").Replace(".ppsm", "").Replace(".ppt", "").Replace(".pps", "")
 
                         ' The first match wanted is the full file name in square brackets inside
                         ' the window title. The later branches try the name without its extension.
