@@ -1,5 +1,4 @@
 Imports Microsoft.Office.Core
-Imports Xunit
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 
 ''' <summary>
