@@ -115,7 +115,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
             End Get
         End Property
 
-        Public ReadOnly Property Count As Integer
+        Friend ReadOnly Property Count As Integer
             Get
                 SyncLock _slides
                     Return _slides.Count
@@ -138,7 +138,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class SlideShowTransition
-        Public Property AdvanceOnClick As MsoTriState = MsoTriState.msoTrue
+        Public ReadOnly Property AdvanceOnClick As MsoTriState = MsoTriState.msoTrue
         Public Property AdvanceOnTime As MsoTriState = MsoTriState.msoFalse
         Public Property AdvanceTime As Single
     End Class

@@ -122,12 +122,12 @@ Public Class AddInTests
     <Fact>
     Public Sub BringToFront_ActivatesShowWindow_OnlyWhenSet()
         Dim window As PowerPoint.SlideShowWindow = RunShow(60)
-        Threading.Thread.Sleep(5500)
+        Threading.Thread.Sleep(6000)
         Assert.True(window.Activations > 0)
 
         PPSlideShow.My.Settings.BringToFront = False
         window = RunShow(60)
-        Threading.Thread.Sleep(5500)
+        Threading.Thread.Sleep(6000)
         Assert.Equal(0, window.Activations)
     End Sub
 
