@@ -18,12 +18,10 @@ Module Program
 
         Dim presentation As New PowerPoint.Presentation(app, args(0))
         For Each timing As String In args.Skip(2)
+            Dim transition As PowerPoint.SlideShowTransition = presentation.Slides.Add().SlideShowTransition
             If timing <> "click" Then
-                Dim transition As PowerPoint.SlideShowTransition = presentation.Slides.Add().SlideShowTransition
                 transition.AdvanceOnTime = MsoTriState.msoTrue
                 transition.AdvanceTime = CSng(timing)
-            Else
-                presentation.Slides.Add()
             End If
         Next
 
