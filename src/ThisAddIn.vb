@@ -106,11 +106,11 @@ Public NotInheritable Class ThisAddIn
             ' effect during a running show.
             If My.Settings.KeepRunning = True Then
                 If _CurrentSlideShow IsNot Nothing Then
-                    ' CurrentShowPosition is 1-based and is used directly as the index into
-                    ' Presentation.Slides.
+                    ' CurrentShowPosition counts only the slides on show, so it differs from the
+                    ' slide index past hidden slides or in a custom show. The view gives the slide.
                     Dim currentSlideIndex As Integer = _CurrentSlideShow.View.CurrentShowPosition
 
-                    Dim currentSlide As PowerPoint.Slide = _CurrentSlideShow.Presentation.Slides(currentSlideIndex)
+                    Dim currentSlide As PowerPoint.Slide = _CurrentSlideShow.View.Slide
 
                     If currentSlide IsNot Nothing Then
                         _logging.LogMessageToFile("CurrentSlide: " & currentSlideIndex)

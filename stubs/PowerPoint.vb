@@ -115,13 +115,12 @@ Namespace Microsoft.Office.Interop.PowerPoint
             End Get
         End Property
 
-        Friend ReadOnly Property Count As Integer
-            Get
-                SyncLock _slides
-                    Return _slides.Count
-                End SyncLock
-            End Get
-        End Property
+        ''' <summary>The slides that a show runs through, in order: all but the hidden ones.</summary>
+        Friend Function Shown() As List(Of Slide)
+            SyncLock _slides
+                Return _slides.FindAll(Function(slide) slide.SlideShowTransition.Hidden <> MsoTriState.msoTrue)
+            End SyncLock
+        End Function
 
         ''' <summary>Appends a slide that advances on click only, until its transition is set.</summary>
         Public Function Add() As Slide
@@ -141,6 +140,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public ReadOnly Property AdvanceOnClick As MsoTriState = MsoTriState.msoTrue
         Public Property AdvanceOnTime As MsoTriState = MsoTriState.msoFalse
         Public Property AdvanceTime As Single
+        Public Property Hidden As MsoTriState = MsoTriState.msoFalse
     End Class
 
     Public Class SlideShowWindow
@@ -186,6 +186,15 @@ Namespace Microsoft.Office.Interop.PowerPoint
             End Get
         End Property
 
+        ''' <summary>The slide on show: the one at CurrentShowPosition among the slides that aren't hidden.</summary>
+        Public ReadOnly Property Slide As Slide
+            Get
+                SyncLock _lock
+                    Return _window.Presentation.Slides.Shown()(_position - 1)
+                End SyncLock
+            End Get
+        End Property
+
         ''' <summary>Whole seconds since the current slide came up.</summary>
         Public ReadOnly Property SlideElapsedTime As Integer
             Get
@@ -200,7 +209,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Dim presentation As Presentation = _window.Presentation
             Dim ended As Boolean
             SyncLock _lock
-                If _position < presentation.Slides.Count Then
+                If _position < presentation.Slides.Shown().Count Then
                     _position += 1
                 ElseIf presentation.SlideShowSettings.LoopUntilStopped = MsoTriState.msoTrue Then
                     _position = 1

@@ -111,6 +111,20 @@ Public Class AddInTests
     End Sub
 
     <Fact>
+    Public Sub Watchdog_ChecksTheSlideOnShow_NotTheHiddenOneAtItsIndex()
+        Dim presentation As New PowerPoint.Presentation(App, "hidden.pptx")
+        Dim hidden As PowerPoint.SlideShowTransition = presentation.Slides.Add().SlideShowTransition
+        hidden.Hidden = MsoTriState.msoTrue
+        hidden.AdvanceOnTime = MsoTriState.msoTrue
+        presentation.Slides.Add()
+        presentation.Slides.Add()
+        _window = presentation.SlideShowSettings.Run()
+        Threading.Thread.Sleep(10500)
+
+        Assert.Equal(1, _window.View.CurrentShowPosition)
+    End Sub
+
+    <Fact>
     Public Sub Watchdog_PushesNothingWithKeepRunningOff()
         PPSlideShow.My.Settings.KeepRunning = False
         Dim window As PowerPoint.SlideShowWindow = RunShow(0, 0)
