@@ -29,8 +29,7 @@ Public NotInheritable Class ThisAddIn
     End Sub
 
     Private Sub Application_SlideShowBegin(ByVal Wn As PowerPoint.SlideShowWindow) Handles Application.SlideShowBegin
-        ' Every failure is swallowed. If a step throws, the later ones are skipped, including
-        ' starting the timer.
+        ' A failure is logged, and the later steps are skipped, but the timer still starts.
         Try
             _logging.LogMessageToFile("SlideShowBegin " & Wn.Presentation.FullName)
             _CurrentSlideShow = Wn
@@ -62,7 +61,9 @@ Public NotInheritable Class ThisAddIn
                     Wn.Presentation.SlideShowSettings.LoopUntilStopped = MsoTriState.msoTrue
                 End If
             End If
-
+        Catch ex As Exception
+            _logging.LogMessageToFile("SlideShowBegin error: " & ex.Message)
+        Finally
             ' Only one timer exists however many shows begin. A later show reuses it, while
             ' _CurrentSlideShow is repointed to the newest window.
             If _tmrCheck Is Nothing Then
@@ -70,8 +71,6 @@ Public NotInheritable Class ThisAddIn
                 _tmrCheck.AutoReset = True
                 _tmrCheck.Start()
             End If
-        Catch ex As Exception
-
         End Try
     End Sub
 
