@@ -107,14 +107,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
     Public Class Slides
         Private ReadOnly _slides As New List(Of Slide)
 
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Slide
-            Get
-                SyncLock _slides
-                    Return _slides(index - 1)
-                End SyncLock
-            End Get
-        End Property
-
         ''' <summary>The slides that a show runs through, in order: all but the hidden ones.</summary>
         Friend Function Shown() As List(Of Slide)
             SyncLock _slides
