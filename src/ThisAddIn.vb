@@ -107,12 +107,12 @@ Public NotInheritable Class ThisAddIn
                 If _CurrentSlideShow IsNot Nothing Then
                     ' CurrentShowPosition counts only the slides on show, so it differs from the
                     ' slide index past hidden slides or in a custom show. The view gives the slide.
-                    Dim currentSlideIndex As Integer = _CurrentSlideShow.View.CurrentShowPosition
+                    Dim currentShowPosition As Integer = _CurrentSlideShow.View.CurrentShowPosition
 
                     Dim currentSlide As PowerPoint.Slide = _CurrentSlideShow.View.Slide
 
                     If currentSlide IsNot Nothing Then
-                        _logging.LogMessageToFile("CurrentSlide: " & currentSlideIndex)
+                        _logging.LogMessageToFile("CurrentSlide: " & currentShowPosition)
                         _logging.LogMessageToFile("SlideElapsedTime: " & _CurrentSlideShow.View.SlideElapsedTime)
                         _logging.LogMessageToFile("AdvanceOnClick: " & currentSlide.SlideShowTransition.AdvanceOnClick.ToString)
                         _logging.LogMessageToFile("AdvanceOnTime: " & currentSlide.SlideShowTransition.AdvanceOnTime.ToString)
