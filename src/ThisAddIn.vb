@@ -156,10 +156,9 @@ Public NotInheritable Class ThisAddIn
                 ' bring forward.
                 If proc.MainWindowTitle.Length > 0 Then
                     If proc.ProcessName = "POWERPNT" Or proc.ProcessName = "POWERPNT.EXE" Or proc.ProcessName = "PPTVIEW" Or proc.ProcessName = "PPTVIEW.EXE" Then
-                        Dim nameWithoutExtension As String = name
                         ' The four-letter extensions are stripped before ".ppt" and ".pps", so
                         ' "deck.pptm" becomes "deck" rather than "deckm".
-                        nameWithoutExtension = nameWithoutExtension.Replace(".pptx", "").Replace(".ppsx", "").Replace(".pptm", "").Replace(".ppsm", "").Replace(".ppt", "").Replace(".pps", "")
+                        Dim nameWithoutExtension As String = name.Replace(".pptx", "").Replace(".ppsx", "").Replace(".pptm", "").Replace(".ppsm", "").Replace(".ppt", "").Replace(".pps", "")
 
                         ' The first match wanted is the full file name in square brackets inside
                         ' the window title. The later branches try the name without its extension.
@@ -181,19 +180,17 @@ Public NotInheritable Class ThisAddIn
                             Try
                                 _logging.LogMessageToFile("Bring to front process named " & proc.ProcessName)
 
-                                Dim myProcessName As String = Nothing
-                                Dim myWindowName As String = proc.MainWindowTitle.ToString
-                                Call FindWindow(myProcessName, myWindowName)
+                                Call FindWindow(Nothing, proc.MainWindowTitle)
                                 ' A handle of 0 means the process has no main window, and the loop
                                 ' moves on to the next process.
-                                Dim retVal As Long = proc.MainWindowHandle.ToInt32
+                                Dim windowHandle As Integer = proc.MainWindowHandle.ToInt32
 
-                                If retVal > 0 Then
+                                If windowHandle > 0 Then
                                     _logging.LogMessageToFile("Bring to front process named " & proc.ProcessName & " completed.")
 
                                     ' Only the first process whose window gets a non-zero handle
                                     ' is brought forward, and then the search ends.
-                                    retVal = SetForegroundWindow(CInt(retVal))
+                                    SetForegroundWindow(windowHandle)
                                     Exit For
                                 End If
                             Catch ex As Exception
